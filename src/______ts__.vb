@@ -1,0 +1,386 @@
+Module モジュール_ts解析
+    ''' <summary>
+    ''' err is 0 on success. The utime fields hold time2unix of the matching Date minus 9 hours.
+    ''' </summary>
+    Public Structure ts_structure
+        Public sid As Integer
+        Public sid_str As String
+        Public sid_count As Integer
+        Public start_time As Date
+        Public start_utime As Integer
+        Public end_time As Date
+        Public end_utime As Integer
+        Public err As Integer
+        Public errstr As String
+    End Structure
+
+    ''' <summary>
+    ''' Reads 188-byte packets from the start to get the earliest PID 0x14 time and the PAT service
+    ''' IDs. It then reads backwards from the end to get the last time. Opening throws on a missing
+    ''' file, and that is not caught here.
+    ''' </summary>
+    Public Function F_ts2sid_all(fullpathfilename As String) As ts_structure
+
+        ' Bytes 8–9 of a PID 0x14 packet count days from this date, the Modified Julian Day epoch.
+        Dim epg_start_date As Date = "1858/11/17"
+
+
+        Dim fs As IO.FileStream
+        Dim buf() As Byte
+
+        Dim j, ii As Integer
+        Dim h As Integer = -1 'ts2strのh
+
+
+        fs = New IO.FileStream(fullpathfilename, IO.FileMode.Open, IO.FileAccess.Read)
+        ' One transport-stream packet; the file must start on a packet boundary.
+        ReDim buf(188 - 1)
+
+        Dim select_sid_unix As Integer = 0
+        Dim sid_str As String = ""
+        Dim m_str As String = ""
+
+
+        ' Later than any real time, so the first decoded time always replaces it.
+        Dim start_time As Date = "2037/12/31"
+        Dim f_get_start_time As Integer = 0 '0 or 99
+        Dim f_FF_count As Integer = 0
+        Dim err_num As Integer = 0
+        Dim err_str As String = ""
+
+        Dim sizereadtotal = 0
+
+
+        Do
+            Try
+                Dim sizeread As Integer = fs.Read(buf, 0, buf.Length)
+
+            Catch ex As Exception
+                err_num = 6
+                err_str = ex.Message
+                Exit Do
+
+            End Try
+
+            Dim sizereadnow = 0
+
+            Dim pktype As Integer
+
+            ' Every packet must begin with the 0x47 sync byte; otherwise the scan stops with error
+            ' 1.
+            If buf(0) <> Convert.ToInt32("47", 16) Then
+                err_num = 1
+                err_str = "ヘッダーエラー 0x47から始まっていません"
+                Exit Do 'ヘッダーエラー
+            End If
+
+
+            Dim pcr_unix_usec As Date = "1970/01/01 09:00:00"
+            Dim pcr_sec As Integer = 0
+
+            Dim lbPayloadUnitStart As Integer = (buf(1) And Convert.ToInt32("40", 16)) / Convert.ToInt32("40", 16)
+
+            ' The 13-bit PID is the low five bits of byte 1 plus all of byte 2; e.g. 0x40, 0x14
+            ' gives 0x14.
+            Dim lbPID = (buf(1) And Convert.ToInt32("1F", 16)) * &H100 + buf(2)
+            ' Padding makes PID 0 read "00", so it matches the PAT case.
+            Dim lbPID16 As String = Convert.ToString(lbPID, 16).PadLeft(2, "0")
+
+            Dim lbAiruFlag As Integer = (buf(3) And Convert.ToInt32("20", 16)) / Convert.ToInt32("20", 16)
+            Dim lbPayloadFlag As Integer = (buf(3) And Convert.ToInt32("10", 16)) / Convert.ToInt32("10", 16)
+
+            Select Case lbPID16
+
+                Case "14" 'PID=14
+                    If f_get_start_time <= 1 Then 'start_timeが50年を切る以降の場合
+                        sizereadnow = 2
+                        pcr_sec = buf(8) * &H100 + buf(9)
+                        pcr_unix_usec = DateAdd(DateInterval.Day, pcr_sec, epg_start_date)
+                        ' Hours, minutes and seconds are BCD: the hex text of 0x23 is "23", which
+                        ' Val reads as 23.
+                        pcr_unix_usec = DateAdd(DateInterval.Hour, Val(Convert.ToString(buf(10), 16)), pcr_unix_usec)
+                        pcr_unix_usec = DateAdd(DateInterval.Minute, Val(Convert.ToString(buf(11), 16)), pcr_unix_usec)
+                        pcr_unix_usec = DateAdd(DateInterval.Second, Val(Convert.ToString(buf(12), 16)), pcr_unix_usec)
+
+
+                        'マミったらstart_timeが50年を切った場合
+                        If f_get_start_time = 1 Then
+
+                            Dim pcr_unix As Integer = time2unix(pcr_unix_usec)
+                            Dim start_unix As Integer = time2unix(start_time)
+
+                            ' The second time packet must fall 0–60 s after the first. Then 99
+                            ' stops further time decoding; otherwise error 2 ends the scan.
+                            If pcr_unix - start_unix < 0 Or pcr_unix - start_unix > 60 Then
+                                err_num = 2
+                                err_str = "録画開始時刻が不正です。1=" & start_time & " 2=" & pcr_unix_usec
+                                Exit Do
+                            Else
+                                f_get_start_time = 99
+                            End If
+
+                        End If
+
+
+                        If pcr_unix_usec < start_time Then
+                            start_time = pcr_unix_usec
+                            f_get_start_time += 1
+                        End If
+
+
+                    End If
+
+
+                Case "00" 'PID="00" パット情報
+                    If f_FF_count <= 10 Then
+                        If buf(4) = 0 And lbPayloadUnitStart = 1 Then
+                            sizereadnow = 3
+
+                            ' With pointer field 0 the PAT program loop starts at byte 13, so
+                            ' bytes 17–18 are the program number of the second entry.
+                            Dim s_sid As String = CInt(buf(17) * &H100 + buf(18)).ToString
+
+                            ' Program number 0 is skipped.
+                            If Val(s_sid) > 0 Then
+                                If sid_str.IndexOf(s_sid) < 0 Then
+                                    ' sid_str becomes a colon-joined list such as "1024:1032".
+                                    sid_str = sid_str & m_str & s_sid
+                                    m_str = ":"
+                                End If
+
+
+
+                                ' The smallest nonzero program number seen becomes the returned
+                                ' sid.
+                                If Val(s_sid) < select_sid_unix Or select_sid_unix = 0 Then
+                                    select_sid_unix = Val(s_sid)
+                                End If
+
+                                f_FF_count += 1
+                            End If
+
+                        End If
+                    End If
+
+
+            End Select
+
+            If h >= 1 Then 'リストファイル内
+                pktype = 0
+                If sizereadnow >= 2 Then 'パレットなど
+                    Dim dump_str As String
+                    For ii = 0 To 15
+                        dump_str = ""
+                        For j = 0 To 15
+                            If ii = 11 And j = 12 Then
+                                pktype = 9
+                                Exit For
+                            End If
+                            dump_str = dump_str & Convert.ToString(buf(ii * 16 + j), 16).PadLeft(2, "0") & " "
+
+                        Next
+                        If pktype = 9 Then
+                            Exit For
+                        End If
+                    Next
+                    If sizereadnow = 2 Then
+                    ElseIf sizereadnow = 3 And sid_str.Length > 0 Then
+                    End If
+
+                End If
+
+
+            End If
+            sizereadtotal += 1
+
+            ' Stops after 300,000 packets (about 56 MB), or once a time has been read and ten PAT
+            ' hits counted.
+            If sizereadtotal >= 300000 Or (f_get_start_time >= 1 And f_FF_count >= 10) Then
+                'ロープログラムを終了
+                Exit Do
+            End If
+
+        Loop
+
+        ' The message tells whether no time packet "(tot)" or too few PAT hits "(pat)" caused the
+        ' limit.
+        If sizereadtotal >= 300000 Then
+            err_num = 3
+            If err_str.Length = 0 Then
+                If f_get_start_time = 0 Then err_str = "必要なパケットが見つかりませんでした。(tot)"
+                If f_get_start_time <> 0 Then err_str = "必要なパケットが見つかりませんでした。(pat)"
+
+            End If
+        End If
+
+
+        ' Earlier than any real time, so the first time found from the end replaces it. It is
+        ' returned unchanged when the end scan is skipped or finds nothing.
+        Dim start_timeTO As Date = "1970/01/01"
+
+        Dim f_get_start_timeTO As Integer = 0 '0 or 99
+        Dim f_end_time As Integer = 1
+
+        ' The end scan runs only when the forward scan had no error.
+        If err_num = 0 Then
+
+
+            Dim end_time As Date = "2037/12/31"
+
+
+            'ファイルの最後から解析が必要な場合
+            fs.Seek(0, IO.SeekOrigin.End)
+
+            For f_end_time = 1 To 299999
+
+                Try
+                    ' Each pass seeks back two packets and reads one, a net step of 188 bytes
+                    ' back; the first pass reads the last packet. The file length must be a
+                    ' multiple of 188.
+                    fs.Seek(-376, IO.SeekOrigin.Current)
+                    Dim sizeread As Integer = fs.Read(buf, 0, buf.Length)
+
+                Catch ex As Exception
+                    err_num = 15
+                    err_str = "[末尾から]" & ex.Message
+                    Exit For
+
+                End Try
+
+                Dim sizereadnow = 0
+
+                Dim pktype As Integer
+
+                If buf(0) <> Convert.ToInt32("47", 16) Then
+                    err_num = 11
+                    err_str = "[末尾から]ヘッダーエラー0x47から始まっていません"
+                    Exit For
+                End If
+
+
+                Dim pcr_unix_usec As Date = "1970/01/01 09:00:00"
+                Dim pcr_sec As Integer
+
+                Dim lbPID = (buf(1) And Convert.ToInt32("1F", 16)) * &H100 + buf(2)
+                Dim lbPID16 As String = Convert.ToString(lbPID, 16).PadLeft(2, "0")
+                Select Case lbPID16
+
+                    Case "14" 'PID=14
+                        If f_get_start_timeTO <= 1 Then 'start_timeが50年を切る以降の場合
+                            sizereadnow = 2
+                            pcr_sec = buf(8) * &H100 + buf(9)
+                            pcr_unix_usec = DateAdd(DateInterval.Day, pcr_sec, epg_start_date)
+                            pcr_unix_usec = DateAdd(DateInterval.Hour, Val(Convert.ToString(buf(10), 16)), pcr_unix_usec)
+                            pcr_unix_usec = DateAdd(DateInterval.Minute, Val(Convert.ToString(buf(11), 16)), pcr_unix_usec)
+                            pcr_unix_usec = DateAdd(DateInterval.Second, Val(Convert.ToString(buf(12), 16)), pcr_unix_usec)
+
+
+                            'マミったらstart_timeが50年を切った場合
+                            If f_get_start_timeTO = 1 Then
+
+                                Dim pcr_unix As Integer = time2unix(pcr_unix_usec)
+                                Dim end_unix As Integer = time2unix(start_timeTO)
+
+                                If end_unix - pcr_unix < 0 Or end_unix - pcr_unix > 60 Then
+                                    err_num = 12
+                                    err_str = "[末尾から]録画終了時刻が不正です。1=" & start_timeTO & " 2=" & pcr_unix_usec
+                                    Exit For
+                                Else
+                                    f_get_start_timeTO = 99
+                                End If
+
+                            End If
+
+
+                            If pcr_unix_usec > start_timeTO Then
+                                start_timeTO = pcr_unix_usec
+                                f_get_start_timeTO += 1
+                            End If
+
+
+                        End If
+
+
+                End Select
+
+                If h >= 1 Then 'リストファイル内
+                    If sizereadnow = 2 Then 'パレットなど
+                        pktype = 0
+                        Dim dump_str As String
+                        For ii = 0 To 15
+                            dump_str = ""
+                            For j = 0 To 15
+                                If ii = 11 And j = 12 Then
+                                    pktype = 9
+                                    Exit For
+                                End If
+                                dump_str = dump_str & Convert.ToString(buf(ii * 16 + j), 16).PadLeft(2, "0") & " "
+
+                            Next
+                            If pktype = 9 Then
+                                Exit For
+                            End If
+                        Next
+                        If sizereadnow = 2 Then
+                        End If
+
+                    End If
+
+
+                End If
+
+                ' The scan stops at the first time packet found from the end, which is the last
+                ' one in the file.
+                If f_get_start_timeTO <= 0 Then
+                Else
+                    Exit For
+                End If
+
+            Next
+
+            ' Only a loop that ran to its end leaves the counter at 300000.
+            If f_end_time >= 300000 Then
+                err_num = 14
+                If err_str.Length = 0 Then
+                    If f_get_start_timeTO = 0 Then err_str = "[末尾から]必要なパケットが見つかりませんでした。(tot)"
+                    If f_get_start_timeTO <> 0 Then err_str = "[末尾から]必要なパケットが見つかりませんでした。(pat)"
+
+                End If
+            End If
+
+        End If
+
+
+        fs.Close()
+
+        If h >= 0 Then
+
+            If err_str.Length > 0 Then
+            End If
+
+            If sid_str.IndexOf(":") >= 0 Then
+            End If
+
+        End If
+
+        ' 2 means more than one service ID, not an exact count.
+        If sid_str.IndexOf(":") > 0 Then
+            F_ts2sid_all.sid_count = 2
+        Else
+            F_ts2sid_all.sid_count = 1
+        End If
+
+
+        F_ts2sid_all.sid = select_sid_unix
+        F_ts2sid_all.sid_str = sid_str
+        F_ts2sid_all.start_time = start_time
+        ' 32400 s is 9 hours.
+        F_ts2sid_all.start_utime = time2unix(start_time) - 32400
+        F_ts2sid_all.end_time = start_timeTO
+        F_ts2sid_all.end_utime = time2unix(start_timeTO) - 32400
+        F_ts2sid_all.err = err_num
+        F_ts2sid_all.errstr = err_str
+
+    End Function
+
+End Module
