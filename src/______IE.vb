@@ -92,4 +92,20 @@ Module モジュール_IE
 
     End Sub
 
+    ''' <summary>
+    ''' The shown page's HTML: IE's when form2_browser_on is 0, else the built-in browser's. "-1" when
+    ''' it can't be read, e.g. the browser is gone.
+    ''' </summary>
+    Public Function Get_IE_Source() As String
+        Try
+            If form2_browser_on = 0 Then
+                Return IEappl.Document.body.outerhtml.ToString
+            Else
+                Return Form2.AxWebBrowser1.Document.body.outerhtml.ToString
+            End If
+        Catch ex As Exception
+            Return "-1"
+        End Try
+    End Function
+
 End Module
