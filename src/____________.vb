@@ -266,11 +266,10 @@ Module モジュール_コメント取得
                     ' attributes with positive values.
                     If jklnum > 0 And mcount > 0 And mstart > 0 And mend > 0 Then
 
-                        ' mcount is the last index minus the index of the first positive mtime: 10
-                        ' records with the first positive at index 2 give 9 - 2 = 7. If none is
-                        ' positive, the loop leaves cnts at jklbuf.Length, mcount becomes -1 and
-                        ' is clamped to 0, and the header is not rewritten.
-                        mcount = jklbuf.Length - 1
+                        ' mcount counts the records with a positive mtime; the lines without a date
+                        ' (such as the empty one after the file's last line break) are no comments.
+                        ' If none is positive, mcount is 0 and the header is not rewritten.
+                        mcount = Array.FindAll(jklbuf, Function(r) r.mtime > 0).Length
                         Dim cnts As Integer
                         For cnts = 0 To jklbuf.Length - 1
                             If jklbuf(cnts).mtime > 0 Then
@@ -281,10 +280,6 @@ Module モジュール_コメント取得
                                 Exit For
                             End If
                         Next
-                        mcount = mcount - cnts
-                        If mcount < 0 Then
-                            mcount = 0
-                        End If
                         For cnts = jklbuf.Length - 1 To 0 Step -1
                             If jklbuf(cnts).mtime > 0 Then
                                 mend = jklbuf(cnts).mtime
