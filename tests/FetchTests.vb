@@ -80,3 +80,31 @@ Public Class FetchTests
             End Sub)
     End Sub
 End Class
+
+Public Class SourceTests
+    <Fact>
+    Public Sub Pattern_test_shows_source_markers_and_posts_of_any_date()
+        Run(Sub()
+                FetchTests.Prepare()
+                Main.Button2.PerformClick()
+                Assert.Contains("<dl class=""thread"">", Main.TextBox1.Text)
+                Assert.Contains("パターン[2ch]　中間テスト結果　○成功", Log())
+                Assert.Contains("スレ開始位置=", Log())
+                Assert.Contains("日時指定無しの結果を表示しています", Main.TextBox3.Text)
+                Assert.Contains("(QrStUvWx0) 範囲外", Main.TextBox3.Text)
+                Assert.Equal(2, File.ReadAllLines(FetchTests.Log1).Length)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Open_source_saves_temp_txt_and_opens_it()
+        Run(Sub()
+                FetchTests.Prepare()
+                ' Mono's shell-execute opens no document, so the program says it could not open it.
+                Dim message = Answer("OK")
+                Main.Button4.PerformClick()
+                Assert.Equal(Get_IE_Source(), Read(Path.Combine(Folder, "temp.txt")))
+                Assert.NotNull(message())
+            End Sub)
+    End Sub
+End Class
