@@ -229,7 +229,7 @@ Module モジュール_ts解析
 
 
             'ファイルの最後から解析が必要な場合
-            fs.Seek(0, IO.SeekOrigin.End)
+            fs.Seek(188, IO.SeekOrigin.End)
 
             For f_end_time = 1 To 299999
 

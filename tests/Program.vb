@@ -1,5 +1,6 @@
 Imports System.Collections.Concurrent
 Imports System.Runtime.ExceptionServices
+Imports System.Linq
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
@@ -112,14 +113,22 @@ Friend Module Program
     ''' Clicks the button captioned answer on the next message box that opens, as its user would.
     ''' Returns a function that gives the box's text once it has been answered.
     ''' </summary>
-    Public Function Answer(ByVal caption As String) As Func(Of String)
+    Public Function Answer(ByVal caption As String, Optional ByVal typed As String = Nothing) As Func(Of String)
         Dim seen As String = Nothing
         Dim timer As New Timer With {.Interval = 100}
         AddHandler timer.Tick, Sub()
                                    For Each f As Form In Application.OpenForms
                                        If f IsNot Main And f IsNot Browser Then
-                                           For Each c As Control In f.Controls
+                                           Dim all As New List(Of Control)({f})
+                                           For i = 0 To Integer.MaxValue
+                                               If i >= all.Count Then Exit For
+                                               all.AddRange(all(i).Controls.Cast(Of Control))
+                                           Next
+                                           For Each c As Control In all
                                                seen &= c.Text & vbLf
+                                               If typed IsNot Nothing And TypeOf c Is ComboBox Then c.Text = typed
+                                           Next
+                                           For Each c As Control In all
                                                If TypeOf c Is Button And c.Text.Contains(caption) Then
                                                    timer.Stop()
                                                    CType(c, Button).PerformClick()
