@@ -579,7 +579,7 @@ Module モジュール_サーバー時刻取得
 
     Public Function F_get_url_from_key2(ByRef html As String, ByVal key As String) As String
         Dim index1 As Integer
-        Dim retcode As String = key
+        Dim retcode As String = ""
 
         index1 = html.IndexOf(key)
         If index1 >= 0 Then
@@ -594,8 +594,7 @@ Module モジュール_サーバー時刻取得
         End If
 
 
-        ' When key is not found, retcode is still key itself, so a non-empty key never yields an
-        ' empty result.
+        ' When key is not found, retcode stays empty, and the caller reports that no server matches.
         If retcode.Length > 0 Then
             If retcode.Substring(retcode.Length - 1, 1) <> "/" Then
                 retcode = retcode & "/"

@@ -6,7 +6,7 @@ Public Class IeTests
     End Function
 
     ''' <summary>Runs body with innerBrowser = 0 in Nicoj2Plus.ini, quitting IE afterwards.</summary>
-    Private Shared Sub InIeMode(ByVal body As Action)
+    Friend Shared Sub InIeMode(ByVal body As Action)
         Dim ini As String = Path.Combine(Folder, "Nicoj2Plus.ini")
         Dim settings As String = Read(ini)
         Try
