@@ -82,7 +82,7 @@ Friend Module Program
             File.Delete(Path.Combine(Folder, name))
         Next
         ' The program's module state as a new process has it.
-        n2shift_str = "" : n2shift_text = "" : margin1 = 0 : margin2 = 0 : show_test = 1 : log1 = ""
+        n2shift_str = "" : n2shift_text = "" : n2shift_s = 0 : margin1 = 0 : margin2 = 0 : show_test = 1 : log1 = ""
         mtime_start = 0 : mtime_end = 2147400000 : txtfilefullpath = "" : jklfilefullpath = "" : filepath = ""
         cmd_noname = "" : IE_url = ""
         If Directory.Exists(Work) Then Directory.Delete(Work, True)
