@@ -51,6 +51,9 @@ Public Class StartTests
                     Launch()
                     Assert.NotNull(message())
                     Assert.True(form.IsDisposed)
+                    ' The start goes on to enable the timer of the closed window; the program's process
+                    ' ends there, this one goes on to other tests.
+                    form.Timer1.Stop()
                 Finally
                     File.Move(ini & ".away", ini)
                 End Try
