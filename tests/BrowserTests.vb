@@ -11,37 +11,33 @@ Public Class BrowserTests
     <Fact>
     Public Sub Url_box_go_enter_back_forward_and_bookmarks()
         Run(Sub()
-                Dim ini As String = Path.Combine(Folder, "Nicoj2Plus.ini")
-                Dim settings As String = Read(ini)
-                Try
-                    Fresh()
-                    Pages()
-                    Write(ini, settings & "bookmark2 = " & Work & "b.html,Bページ" & vbCrLf)
-                    Launch()
-                    Assert.True(Browser.Button3.Visible)
-                    Assert.Equal("Bページ", Browser.Button3.Text)
+                WithSettings(Function(s) s & "bookmark2 = " & Work & "b.html,Bページ" & vbCrLf,
+                             Sub()
+                                 Fresh()
+                                 Pages()
+                                 Launch()
+                                 Assert.True(Browser.Button3.Visible)
+                                 Assert.Equal("Bページ", Browser.Button3.Text)
 
-                    Browser.TextBox1.Text = Work & "a.html"
-                    Browser.Button1.PerformClick()
-                    Assert.Contains("page a", Get_IE_Source())
-                    Assert.Equal("読込完了", Browser.Label1.Text)
+                                 Browser.TextBox1.Text = Work & "a.html"
+                                 Browser.Button1.PerformClick()
+                                 Assert.Contains("page a", Get_IE_Source())
+                                 Assert.Equal("読込完了", Browser.Label1.Text)
 
-                    Browser.Button3.PerformClick()
-                    Assert.Equal(Work & "b.html", Browser.TextBox1.Text)
-                    Assert.Contains("page b", Get_IE_Source())
+                                 Browser.Button3.PerformClick()
+                                 Assert.Equal(Work & "b.html", Browser.TextBox1.Text)
+                                 Assert.Contains("page b", Get_IE_Source())
 
-                    Browser.Button8.PerformClick()
-                    Assert.Contains("page a", Get_IE_Source())
-                    Browser.Button9.PerformClick()
-                    Assert.Contains("page b", Get_IE_Source())
-                    Browser.Button10.PerformClick()
+                                 Browser.Button8.PerformClick()
+                                 Assert.Contains("page a", Get_IE_Source())
+                                 Browser.Button9.PerformClick()
+                                 Assert.Contains("page b", Get_IE_Source())
+                                 Browser.Button10.PerformClick()
 
-                    Browser.TextBox1.Text = Work & "a.html"
-                    GetType(Control).GetMethod("OnKeyPress", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Browser.TextBox1, {New KeyPressEventArgs(ChrW(13))})
-                    Assert.Contains("page a", Get_IE_Source())
-                Finally
-                    File.WriteAllText(ini, settings, System.Text.Encoding.GetEncoding("shift_jis"))
-                End Try
+                                 Browser.TextBox1.Text = Work & "a.html"
+                                 GetType(Control).GetMethod("OnKeyPress", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Browser.TextBox1, {New KeyPressEventArgs(ChrW(13))})
+                                 Assert.Contains("page a", Get_IE_Source())
+                             End Sub)
             End Sub)
     End Sub
 

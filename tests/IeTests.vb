@@ -7,15 +7,14 @@ Public Class IeTests
 
     ''' <summary>Runs body with innerBrowser = 0 in Nicoj2Plus.ini, quitting IE afterwards.</summary>
     Friend Shared Sub InIeMode(ByVal body As Action)
-        Dim ini As String = Path.Combine(Folder, "Nicoj2Plus.ini")
-        Dim settings As String = Read(ini)
-        Try
-            Write(ini, settings.Replace("innerBrowser = 1", "innerBrowser = 0"))
-            body()
-        Finally
-            Main.Close()
-            Write(ini, settings)
-        End Try
+        WithSettings(Function(s) s.Replace("innerBrowser = 1", "innerBrowser = 0"),
+                     Sub()
+                         Try
+                             body()
+                         Finally
+                             Main.Close()
+                         End Try
+                     End Sub)
     End Sub
 
     <Fact>

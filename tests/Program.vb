@@ -104,6 +104,18 @@ Friend Module Program
         Pump(100)
     End Sub
 
+    ''' <summary>Runs body with Nicoj2Plus.ini as change makes it, and puts the file back after.</summary>
+    Public Sub WithSettings(ByVal change As Func(Of String, String), ByVal body As Action)
+        Dim ini As String = Path.Combine(Folder, "Nicoj2Plus.ini")
+        Dim settings As String = Read(ini)
+        Try
+            Write(ini, change(settings))
+            body()
+        Finally
+            Write(ini, settings)
+        End Try
+    End Sub
+
     Public Sub Write(ByVal name As String, ByVal text As String, Optional ByVal encoding As String = "shift_jis")
         Directory.CreateDirectory(Path.GetDirectoryName(name))
         File.WriteAllText(name, text, System.Text.Encoding.GetEncoding(encoding))

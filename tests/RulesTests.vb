@@ -144,17 +144,16 @@ Public Class RulesTests
     <Fact>
     Public Sub Settings_lines_are_trimmed_and_comments_dropped()
         Run(Sub()
-                Dim ini As String = Path.Combine(Folder, "Nicoj2Plus.ini")
-                Dim settings As String = Read(ini)
                 Try
-                    Write(ini, vbTab & "max_1message_length　= 200 ; comment" & vbCrLf & "allow_br=0" & vbCrLf & "colorset = {red, blue}" & vbCrLf)
-                    Assert.Equal(3, read_ini())
-                    Assert.Equal(200, max_1message_length)
-                    Assert.Equal({"red", "blue"}, colorset)
-                    set_parameter()
-                    Assert.Equal(3, allow_br)
+                    WithSettings(Function(s) vbTab & "max_1message_length　= 200 ; comment" & vbCrLf & "allow_br=0" & vbCrLf & "colorset = {red, blue}" & vbCrLf,
+                                 Sub()
+                                     Assert.Equal(3, read_ini())
+                                     Assert.Equal(200, max_1message_length)
+                                     Assert.Equal({"red", "blue"}, colorset)
+                                     set_parameter()
+                                     Assert.Equal(3, allow_br)
+                                 End Sub)
                 Finally
-                    Write(ini, settings)
                     read_ini()
                 End Try
             End Sub)
