@@ -75,4 +75,19 @@ Public Class StartTests
                 Main.Close()
             End Sub)
     End Sub
+    <Fact>
+    Public Sub Start_with_a_comment_file_takes_it_with_its_jkl_file_and_dates()
+        Run(Sub()
+                Fresh()
+                Write(FetchTests.Log1, FetchTests.Chat(1300000100, "a", "x") & vbCrLf & FetchTests.Chat(1300000900, "b", "y") & vbCrLf, "UTF-8")
+                Write(FetchTests.Jkl, "")
+                ' The test runner's own arguments begin with "/" or "-", so none of them is taken.
+                cmd_noname = FetchTests.Log1
+                Launch()
+                Assert.Equal(FetchTests.Log1, Main.TextBox6.Text)
+                Assert.EndsWith("[jk1](NHK)1300000000.jkl", Main.TextBox7.Text)
+                Assert.Equal("2011/03/13 16:08:20", Main.TextBox8.Text)
+                Assert.Equal("2011/03/13 16:21:40", Main.TextBox9.Text)
+            End Sub)
+    End Sub
 End Class
