@@ -5,10 +5,6 @@
 Namespace AxSHDocVw
 
     Public Class DWebBrowserEvents2_DocumentCompleteEvent
-        Public URL As Object
-        Public Sub New(ByVal url As Object)
-            Me.URL = url
-        End Sub
     End Class
 
     Public Class DWebBrowserEvents2_NewWindow3Event
@@ -119,7 +115,7 @@ Namespace AxSHDocVw
             view.Text = text
             _Busy = False
             RaiseEvent ProgressChange(Me, New DWebBrowserEvents2_ProgressChangeEvent(100, 100))
-            RaiseEvent DocumentComplete(Me, New DWebBrowserEvents2_DocumentCompleteEvent(url))
+            RaiseEvent DocumentComplete(Me, New DWebBrowserEvents2_DocumentCompleteEvent)
         End Sub
     End Class
 End Namespace

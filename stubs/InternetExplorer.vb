@@ -15,10 +15,7 @@ Public Class InternetExplorerApplication
         AddHandler browser.DocumentComplete, Sub() window.Text = browser.LocationName & " - Internet Explorer"
     End Sub
 
-    Public Property Visible As Boolean
-        Get
-            Return window.Visible
-        End Get
+    Public WriteOnly Property Visible As Boolean
         Set(ByVal value As Boolean)
             window.Visible = value
         End Set
