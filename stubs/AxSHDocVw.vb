@@ -1,6 +1,7 @@
 ' Stand-in for the WebBrowser ActiveX control (AxSHDocVw.AxWebBrowser), a Windows-only renderer.
 ' It renders nothing: it loads a page's text (http(s) through WebClient, so the standard http_proxy
-' setting applies; file:// URLs and plain paths from disk), shows that text read-only, and gives it
+' setting applies; file:// URLs and plain paths from disk) in the charset that the Content-Type header
+' or else the page's <meta> names (UTF-8 when neither does), shows that text read-only, and gives it
 ' back as Document.body.outerhtml. It never raises NewWindow3, since it shows no links.
 Namespace AxSHDocVw
 
@@ -91,19 +92,24 @@ Namespace AxSHDocVw
             _Busy = True
             Dim text As String
             Try
+                Dim data() As Byte
+                Dim charset As String = Nothing
                 If url.StartsWith("http://") Or url.StartsWith("https://") Then
                     Using client As New System.Net.WebClient
-                        Dim data() As Byte = client.DownloadData(url)
+                        data = client.DownloadData(url)
                         Dim type As String = client.ResponseHeaders("Content-Type")
-                        Dim charset As String = Nothing
                         If type IsNot Nothing Then charset = New System.Net.Mime.ContentType(type).CharSet
-                        text = System.Text.Encoding.GetEncoding(If(charset, "UTF-8")).GetString(data)
                     End Using
                 ElseIf url.StartsWith("file:") Then
-                    text = System.IO.File.ReadAllText(New Uri(url).LocalPath)
+                    data = System.IO.File.ReadAllBytes(New Uri(url).LocalPath)
                 Else
-                    text = System.IO.File.ReadAllText(url)
+                    data = System.IO.File.ReadAllBytes(url)
                 End If
+                If charset Is Nothing Then
+                    Dim meta = System.Text.RegularExpressions.Regex.Match(System.Text.Encoding.ASCII.GetString(data), "<meta[^>]*charset=[""']?([\w-]+)", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                    If meta.Success Then charset = meta.Groups(1).Value
+                End If
+                text = System.Text.Encoding.GetEncoding(If(charset, "UTF-8")).GetString(data)
             Catch ex As Exception
                 text = ex.Message
             End Try

@@ -8,9 +8,9 @@ Public Class FetchTests
         Return "<chat thread="""" no="""" vpos="""" date=""" & time & """ mail="""" user_id=""" & id & """ anonymity=""1"">" & text & "</chat>"
     End Function
 
-    ''' <summary>A board thread page; each post is {time as "HH:mm:ss" on 2011/03/13 JST, id, text}.</summary>
+    ''' <summary>A board thread page, declared Shift_JIS as the board serves it; each post is {time as "HH:mm:ss" on 2011/03/13 JST, id, text}.</summary>
     Public Shared Function Page(ByVal title As String, ParamArray posts As String()()) As String
-        Dim s As String = "<html><head><title>" & title & "</title></head><body>" & vbLf & "<dl class=""thread"">" & vbLf
+        Dim s As String = "<html><head><meta http-equiv=""Content-Type"" content=""text/html; charset=Shift_JIS""><title>" & title & "</title></head><body>" & vbLf & "<dl class=""thread"">" & vbLf
         For i = 0 To posts.Length - 1
             s &= "<dt>" & (i + 1) & " ：<a href=""mailto:sage""><b>名無しさん</b></a>：2011/03/13(日) " & posts(i)(0) & ".12 ID:" & posts(i)(1) & "<dd> " & posts(i)(2) & " <br><br>" & vbLf
         Next
@@ -24,7 +24,7 @@ Public Class FetchTests
         File.SetLastWriteTime(Log1, New Date(2011, 3, 13, 18, 0, 0))
         Write(Jkl, "<channel=""jk1"" m_count=""2"" m_start=""1300000100"" m_end=""1300000900"">" & vbCrLf & "rest" & vbCrLf, "UTF-8")
         Write(Work & "thread.html", Page("実況スレ",
-            {"16:10:00", "AbCdEfGh0", "一つ目"}, {"16:15:00", "IjKlMnOp0", "二つ目"}, {"16:30:00", "QrStUvWx0", "範囲外"}), "UTF-8")
+            {"16:10:00", "AbCdEfGh0", "一つ目"}, {"16:15:00", "IjKlMnOp0", "二つ目"}, {"16:30:00", "QrStUvWx0", "範囲外"}))
         Launch()
         Main.TextBox6.Text = Log1
         Browser.form2_navigate2(Work & "thread.html")

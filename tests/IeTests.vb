@@ -23,7 +23,7 @@ Public Class IeTests
                 InIeMode(Sub()
                              Fresh("form_status.txt", "text4 = " & Work & "home.html")
                              Write(Work & "home.html", "<html><title>ホーム</title></html>", "UTF-8")
-                             Write(Work & "thread.html", FetchTests.Page("実況スレ", {"16:10:00", "AbCdEfGh0", "一つ目"}), "UTF-8")
+                             Write(Work & "thread.html", FetchTests.Page("実況スレ", {"16:10:00", "AbCdEfGh0", "一つ目"}))
                              Launch()
                              Assert.Contains("IEを起動しました", Log())
                              Assert.Equal(Work & "home.html", IEappl.LocationURL)
