@@ -178,10 +178,9 @@ Public Class Form1
         If Not r Is Nothing Then
             For Line_count = 0 To r.Length - 1
                 line_s = r(Line_count)
-                ' A line is used only when it splits into exactly two parts. A value containing
-                ' "=", such as a home-page URL with a query string, is skipped and the box keeps
-                ' its old text.
-                splt = line_s.Split("=")
+                ' A line is cut at its first "=" only, so a value containing "=", such as a
+                ' home-page URL with a query string, is kept whole.
+                splt = Split(line_s, "=", 2)
                 If splt.Length = 2 Then
                     ss = trim8(splt(0))
                     If ss = "text4" Then

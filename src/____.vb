@@ -71,9 +71,9 @@ Module モジュール_初期設定
                         If input_lines2(i).IndexOf("#") >= 0 Then
                             input_lines2(i) = input_lines2(i).Substring(0, input_lines2(i).IndexOf("#"))
                         End If
-                        ' Lines without "=" give a single part and are skipped. Only the first two
-                        ' parts are used, so a value is cut at any further "=".
-                        str1 = input_lines2(i).Split("="c)
+                        ' Lines without "=" give a single part and are skipped. A line is cut at its
+                        ' first "=" only, so a value such as a bookmark URL may hold "=".
+                        str1 = input_lines2(i).Split(New Char() {"="c}, 2)
                         If str1 Is Nothing Then
                             Continue For
                         Else

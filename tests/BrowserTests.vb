@@ -11,13 +11,16 @@ Public Class BrowserTests
     <Fact>
     Public Sub Url_box_go_enter_back_forward_and_bookmarks()
         Run(Sub()
-                WithSettings(Function(s) s & "bookmark2 = " & Work & "b.html,Bページ" & vbCrLf,
+                WithSettings(Function(s) s & "bookmark2 = " & Work & "b.html,Bページ" & vbCrLf & "bookmark3 = http://menu.2ch.net/bbsmenu.html?a=1,板一覧" & vbCrLf,
                              Sub()
                                  Fresh()
                                  Pages()
                                  Launch()
                                  Assert.True(Browser.Button3.Visible)
                                  Assert.Equal("Bページ", Browser.Button3.Text)
+                                 Browser.Button4.PerformClick()
+                                 Assert.Equal("板一覧", Browser.Button4.Text)
+                                 Assert.Equal("http://menu.2ch.net/bbsmenu.html?a=1", Browser.TextBox1.Text)
 
                                  Browser.TextBox1.Text = Work & "a.html"
                                  Browser.Button1.PerformClick()

@@ -23,6 +23,7 @@ Public Class StartTests
                 Assert.Contains("簡易ブラウザを起動しました", Log())
                 Assert.True(Main.Timer1.Enabled)
 
+                Main.TextBox4.Text = "http://menu.2ch.net/bbsmenu.html?a=1"
                 Main.TextBox13.Text = "12"
                 Main.TextBox12.Text = "/livenhk/,3"
                 Main.Close()
@@ -33,7 +34,7 @@ Public Class StartTests
                 Assert.Equal("/livenhk/,3", Read(Path.Combine(Folder, "2chShift.txt")))
 
                 Launch()
-                Assert.Equal(home, Main.TextBox4.Text)
+                Assert.Equal("http://menu.2ch.net/bbsmenu.html?a=1", Main.TextBox4.Text)
                 Assert.Equal("t,v", Main.DataGridView1.Rows(0).Cells(3).Value)
                 Main.Close()
             End Sub)
