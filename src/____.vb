@@ -24,7 +24,7 @@ Module モジュール_初期設定
             If colorset Is Nothing Then
                 er4_str = "色が指定されていません。"
             Else
-                If colorset.Length = 0 Then
+                If String.Join("", colorset).Length = 0 Then
                     er4_str = "色が指定されていません。"
                 End If
             End If
@@ -99,7 +99,7 @@ Module モジュール_初期設定
                                         str1(1) = str1(1).Replace("{", "").Replace("}", "").Replace("(", "").Replace(")", "")
                                         str2 = str1(1).Split(","c)
                                         ' Split never returns Nothing. An empty value still gives
-                                        ' one empty entry, so the list is never empty here.
+                                        ' one empty entry, which set_parameter reports as no colours.
                                         If str2 Is Nothing Then
                                         Else
                                             If str2.Length > 0 Then
