@@ -895,10 +895,10 @@ Module モジュール_コメント取得
                         buf.user_id = Instr_pickup(res_txt, id1, id2, where, 2147400000)
                         buf.user_id = trim_res(buf.user_id)
                         If buf.user_id.Length > 0 Then
-                            ' IDs of three characters or fewer are replaced by the current
-                            ' time2unix value followed by the millisecond.
+                            ' IDs of three characters or fewer are emptied, so the chat line stores
+                            ' the post's mtime in their place, the same on every read.
                             If buf.user_id.Length <= 3 Then
-                                buf.user_id = time2unix(Now).ToString & Now.Millisecond.ToString
+                                buf.user_id = ""
                             End If
                             where = res_txt.IndexOf(id1, where)
                         End If
@@ -947,12 +947,12 @@ Module モジュール_コメント取得
             End If
 
             If buf.message.Length > 0 Then
-                ' date holds mtime plus n2shift_s, and user_id may be generated from the clock.
-                ' Duplicate checks compare the whole xml line, so the same post read with another
-                ' shift or with a short ID does not match a stored line.
+                ' date holds mtime plus n2shift_s. Duplicate checks compare the whole xml line,
+                ' so the same post read with another shift does not match a stored line. A "<"
+                ' that trim_res decoded from &lt; is escaped again to keep the line XML.
                 buf.xml = "<chat thread=""" & "" & """ no=""" & "" & """ vpos=""" & "" & """ date=""" _
                     & (buf.mtime + n2shift_s).ToString & """ mail=""" & krsu & """ user_id=""" _
-                    & userID_forXML & """ anonymity=""1"">" & buf.message & "</chat>"
+                    & userID_forXML & """ anonymity=""1"">" & buf.message.Replace("<", "&lt;") & "</chat>"
             End If
         End If
 

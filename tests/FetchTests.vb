@@ -64,6 +64,15 @@ Public Class FetchTests
                 Assert.Equal("2", Main.DataGridView1.Rows(0).Cells(9).Value)
                 Assert.Equal("削除", Main.DataGridView1.Rows(0).Cells(10).Value)
                 Assert.Equal("追加", Main.DataGridView1.Rows(1).Cells(10).Value)
+
+                ' A post whose ID has three characters or fewer is stored with its time as the ID,
+                ' so a remove finds it again.
+                Write(Work & "short.html", Page("実況スレ", {"16:10:00", "???", "一つ目"}))
+                Browser.form2_navigate2(Work & "short.html")
+                Main.Button1.PerformClick()
+                Assert.Contains(Chat(1300000200, "1300000200", "一つ目"), Read(Log1, "UTF-8"))
+                Main.Button3.PerformClick()
+                Assert.Equal(2, File.ReadAllLines(Log1).Length)
             End Sub)
     End Sub
 
