@@ -54,6 +54,8 @@ Module モジュール_ts解析
         Do
             Try
                 Dim sizeread As Integer = fs.Read(buf, 0, buf.Length)
+                ' A file that ends before the packets are found fails as the packet limit does.
+                If sizeread < buf.Length Then err_num = 3 : Exit Do
 
             Catch ex As Exception
                 err_num = 6
@@ -142,7 +144,7 @@ Module モジュール_ts解析
 
                             ' Program number 0 is skipped.
                             If Val(s_sid) > 0 Then
-                                If sid_str.IndexOf(s_sid) < 0 Then
+                                If (":" & sid_str & ":").IndexOf(":" & s_sid & ":") < 0 Then
                                     ' sid_str becomes a colon-joined list such as "1024:1032".
                                     sid_str = sid_str & m_str & s_sid
                                     m_str = ":"
@@ -203,8 +205,8 @@ Module モジュール_ts解析
         Loop
 
         ' The message tells whether no time packet "(tot)" or too few PAT hits "(pat)" caused the
-        ' limit.
-        If sizereadtotal >= 300000 Then
+        ' limit or the end of the file.
+        If sizereadtotal >= 300000 Or err_num = 3 Then
             err_num = 3
             If err_str.Length = 0 Then
                 If f_get_start_time = 0 Then err_str = "必要なパケットが見つかりませんでした。(tot)"
