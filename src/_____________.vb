@@ -5,14 +5,15 @@ Module モジュール_コマンドライン
 
     ''' <summary>
     ''' Arguments starting with "/" become names. Each later plain argument is appended,
-    ''' space-joined, to the last name's value. Arguments before any name go to cmd_noname.
+    ''' space-joined, to the last name's value. Arguments before any name are space-joined into
+    ''' cmd_noname.
     ''' </summary>
     Public Sub get_cmdpara()
 
         Dim i As Integer = 0
         Dim cs As String
         For Each cs In My.Application.CommandLineArgs
-            If cs.Substring(0, 1) = "/" Then
+            If cs.StartsWith("/") Then
 
                 ReDim Preserve cmd_name(i)
                 ReDim Preserve cmd_value(i)
@@ -27,7 +28,7 @@ Module モジュール_コマンドライン
                         ' b"; cmdstr2value trims it.
                         cmd_value(i - 1) = cmd_value(i - 1) & " " & Trim(cs)
                     ElseIf i = 0 Then
-                        cmd_noname = Trim(cs)
+                        cmd_noname = Trim(cmd_noname & " " & Trim(cs))
                     End If
                 Catch ex As Exception
                     If cmd_noname.Length = 0 Then
