@@ -316,6 +316,7 @@ Module モジュール_サーバー時刻取得
         Catch ex As System.Net.WebException
 
             log1write(url & " へのアクセスに失敗しました。")
+            If ex.Response IsNot Nothing Then ex.Response.Close()
 
         Finally
 
@@ -460,6 +461,7 @@ Module モジュール_サーバー時刻取得
 
                 statuscode = hwRes.StatusCode
                 statusdescriptor = hwRes.StatusDescription
+                hwRes.Close()
 
 
             Else
