@@ -117,10 +117,10 @@ Module モジュール_サーバー時刻取得
                                         Try
                                             dt = Trim(s2(0))
 
-                                            ' The logs at 163 to 165 add the same 32400 back
-                                            ' before display, so change this offset and those
-                                            ' three together or the logged times will not match
-                                            ' what is compared.
+                                            ' The three logs of these times below add the same
+                                            ' 32400 back before display, so change this offset
+                                            ' and those three together or the logged times will
+                                            ' not match what is compared.
                                             epochtime = time2unix(dt) - 32400 '-9時間??
 
                                             ' Each line sets at most one bound: Exit Try stops a
@@ -526,7 +526,7 @@ Module モジュール_サーバー時刻取得
                             'url://形式かサーチキーか？
                             If Not s2(0).IndexOf("://") > 0 Then
                                 ' A key with no match comes back unchanged and has no "://", so
-                                ' the check at 482 skips it.
+                                ' the check below skips it.
                                 bbsmenu_url = F_get_url_from_key(html, s2(0))
                             Else
                                 bbsmenu_url = s2(0)
