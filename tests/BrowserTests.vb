@@ -1,6 +1,6 @@
 Imports System.Reflection
 
-' J17 the built-in browser window, J9 home page, J16 in the built-in mode.
+' The built-in browser window, the home page, and the timer in the built-in mode.
 Public Class BrowserTests
 
     Private Shared Sub Pages()

@@ -1,4 +1,4 @@
-' J6 the comment file and its dates, J7 閲覧.
+' The comment file and its dates, 閲覧.
 Public Class CommentFileTests
 
     <Fact>

@@ -1,6 +1,6 @@
 Imports System.Reflection
 
-' J8 drag and drop onto the main window, and the .ts reading it rests on.
+' Drag and drop onto the main window, and the .ts reading it rests on.
 Public Class DropTests
     Public Const Ts As String = Work & "rec.ts"
 

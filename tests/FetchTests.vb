@@ -1,4 +1,4 @@
-' J2 fetch posts, J3 remove posts, J4 pattern test, J5 source view.
+' Fetching posts, removing posts, the pattern test, the source view.
 Public Class FetchTests
     Public Const Log1 As String = Work & "jk1\1300000000.txt"
     Public Const Jkl As String = Work & "[jk1](NHK)1300000000.jkl"

@@ -1,6 +1,6 @@
 Imports System.Reflection
 
-' J12 the history grid, J10 the two default buttons, J7 閲覧.
+' The history grid, the two default buttons, 閲覧.
 Public Class GridTests
 
     Private Shared Sub Select1(ByVal column As Integer)

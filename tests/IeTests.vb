@@ -1,4 +1,4 @@
-' Internet Explorer mode (innerBrowser = 0): J16 the timer, J2 through IE.
+' Internet Explorer mode (innerBrowser = 0): the timer, fetching posts through IE.
 Public Class IeTests
 
     Private Shared Function IeWindow() As Form

@@ -1,4 +1,4 @@
-' The rules that fetching and removing posts (J2, J3) rest on.
+' The rules that fetching and removing posts rest on.
 Public Class RulesTests
 
     <Fact>

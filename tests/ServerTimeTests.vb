@@ -1,6 +1,6 @@
 Imports System.Text.RegularExpressions
 
-' J13 the board servers' clock offsets, J14 記録閲覧, J15 the shift estimate. The board servers'
+' The board servers' clock offsets, 記録閲覧, the shift estimate. The board servers'
 ' stand-in runs hayabusa.2ch.net 5 seconds behind this machine (tests/run).
 Public Class ServerTimeTests
     Private Const Hayabusa As String = "http://hayabusa.2ch.net/"

@@ -1,4 +1,4 @@
-' J1 start and close, J11 the pattern-test panel.
+' Start and close, the pattern-test panel.
 Public Class StartTests
 
     <Fact>
