@@ -2,8 +2,6 @@ Public Class Form1
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         F_wait_IE()
         log1write("■コメント取得開始")
-        Dim txtstring As String
-        txtstring = TextBox1.Text.ToString
         F_get_sure_data(1, filepath2filename(txtfilefullpath))
     End Sub
 
@@ -19,12 +17,10 @@ Public Class Form1
         ' is reopened at the home page.
         If form2_browser_on = 0 Then
             If IEappl_on = 1 Then
-                Dim IEssss As String
-                IEssss = Get_IE_Source()
-                If IEssss = "-1" Then
+                If Get_IE_Source() = "-1" Then
                     IEappl = Nothing
                     log1write("IEを起動します")
-                    F_open_IE(TextBox4.Text.ToString)
+                    F_open_IE(TextBox4.Text)
                     log1write("IEを起動しました")
                 End If
             End If
@@ -50,7 +46,7 @@ Public Class Form1
             ' home page.
             If Form2.Visible = False Then
                 Form2.Visible = True
-                Form2.form2_navigate2(TextBox4.Text.ToString)
+                Form2.form2_navigate2(TextBox4.Text)
             End If
 
         End If
@@ -94,7 +90,7 @@ Public Class Form1
         iesource = Get_IE_Source()
         TextBox1.Text = iesource                                   '解析するHTMLテキストを設定
         pdr = Nothing
-        tstr = TextBox2.Text.ToString
+        tstr = TextBox2.Text
         ptn = F_get_pattern(tstr)
         If Not ptn Is Nothing Then
             ' Patterns run from last to first and pdr is overwritten each time, so only the result
@@ -136,15 +132,13 @@ Public Class Form1
             filepath = filepath2path(cmd_noname, "\")
             jklfilefullpath = F_get_jkl_filename(cmd_noname)
             TextBox7.Text = jklfilefullpath
-            F_set_comment_date(TextBox6.Text.ToString)
+            F_set_comment_date(TextBox6.Text)
         End If
 
         F_LOAD_DataGridView1()
         TextBox12.Text = file2str("2chShift.txt", "shift_jis")
-        Dim n2shift As String
         TextBox12.Refresh()
-        n2shift = F_set_servertime(TextBox12.Text.ToString, 0)
-        TextBox12.Text = n2shift
+        TextBox12.Text = F_set_servertime(TextBox12.Text, 0)
 
         ' The settings files are written on close only after this point. If startup fails earlier,
         ' the saved files are not overwritten with half-loaded values.
@@ -153,11 +147,11 @@ Public Class Form1
         ' Both modes call F_open_IE. Only the log text differs.
         If form2_browser_on = 0 Then
             log1write("IEを起動します")
-            F_open_IE(TextBox4.Text.ToString)
+            F_open_IE(TextBox4.Text)
             log1write("IEを起動しました")
         Else
             log1write("簡易ブラウザを起動します")
-            F_open_IE(TextBox4.Text.ToString)
+            F_open_IE(TextBox4.Text)
             log1write("簡易ブラウザを起動しました")
         End If
         Timer1.Enabled = True
@@ -350,7 +344,7 @@ Public Class Form1
 
         mtime_start = 0
         Try
-            mtime_start = time2unix(TextBox8.Text.ToString) - 32400
+            mtime_start = time2unix(TextBox8.Text) - 32400
         Catch ex As Exception
         End Try
     End Sub
@@ -358,21 +352,21 @@ Public Class Form1
     Private Sub TextBox9_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox9.TextChanged
         mtime_end = 2147400000
         Try
-            mtime_end = time2unix(TextBox9.Text.ToString) - 32400
+            mtime_end = time2unix(TextBox9.Text) - 32400
         Catch ex As Exception
         End Try
     End Sub
 
     Private Sub TextBox6_TextChanged(sender As Object, e As EventArgs) Handles TextBox6.TextChanged
 
-        txtfilefullpath = TextBox6.Text.ToString
+        txtfilefullpath = TextBox6.Text
         filepath = filepath2path(txtfilefullpath, "\")
         ' Only .txt logs get a jkl lookup, because F_get_jkl_filename returns an empty string for
         ' anything else. That is why the jkl box is disabled for .xml.
         If txtfilefullpath.IndexOf(".txt") > 0 Or txtfilefullpath.IndexOf(".xml") > 0 Then
             jklfilefullpath = F_get_jkl_filename(txtfilefullpath)
             TextBox7.Text = jklfilefullpath
-            F_set_comment_date(TextBox6.Text.ToString)
+            F_set_comment_date(TextBox6.Text)
             If txtfilefullpath.IndexOf(".txt") >= 0 Then
                 TextBox7.Enabled = True
             Else
@@ -382,14 +376,14 @@ Public Class Form1
     End Sub
 
     Private Sub TextBox7_TextChanged(sender As Object, e As EventArgs) Handles TextBox7.TextChanged
-        jklfilefullpath = TextBox7.Text.ToString
+        jklfilefullpath = TextBox7.Text
     End Sub
 
     Private Sub Form1_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If Nicoj2plus_started = 1 Then
 
 
-            str2file("2chShift.txt", TextBox12.Text.ToString, "shift_jis")
+            str2file("2chShift.txt", TextBox12.Text, "shift_jis")
             Dim c1 As String
             c1 = ""
             c1 = c1 & "text4 = " & trim8(TextBox4.Text) & vbCrLf
@@ -418,7 +412,7 @@ Public Class Form1
 
             str2file("form2_status.txt", c2, "shift_jis")
 
-            str2file("pattern.txt", TextBox2.Text.ToString, "shift_jis")
+            str2file("pattern.txt", TextBox2.Text, "shift_jis")
             F_SAVE_DataGridView1()
         End If
 
@@ -465,15 +459,15 @@ Public Class Form1
     End Sub
 
     Private Sub Button9_Click(sender As Object, e As EventArgs) Handles Button9.Click
-        F_set_comment_date(TextBox6.Text.ToString)
+        F_set_comment_date(TextBox6.Text)
 
     End Sub
 
     Private Sub Button7_Click(sender As Object, e As EventArgs) Handles Button7.Click
-        If TextBox6.Text.ToString.Length > 0 Then
+        If TextBox6.Text.Length > 0 Then
             F_set_ppath4program()
             Try
-                System.Diagnostics.Process.Start(TextBox6.Text.ToString)
+                System.Diagnostics.Process.Start(TextBox6.Text)
             Catch ex As Exception
                 MsgBox("ファイルを開けませんでした。" & ex.Message)
             End Try
@@ -481,10 +475,10 @@ Public Class Form1
     End Sub
 
     Private Sub Button8_Click(sender As Object, e As EventArgs) Handles Button8.Click
-        If TextBox7.Text.ToString.Length > 0 Then
+        If TextBox7.Text.Length > 0 Then
             F_set_ppath4program()
             Try
-                System.Diagnostics.Process.Start(TextBox7.Text.ToString)
+                System.Diagnostics.Process.Start(TextBox7.Text)
             Catch ex As Exception
                 MsgBox("ファイルを開けませんでした。" & ex.Message)
             End Try
@@ -523,11 +517,11 @@ Public Class Form1
             Try
                 ' If quit throws, the Try skips F_open_IE, so no new window is opened.
                 Call IEappl.quit
-                F_open_IE(TextBox4.Text.ToString)
+                F_open_IE(TextBox4.Text)
             Catch ex As Exception
             End Try
         Else
-            Form2.form2_navigate2(TextBox4.Text.ToString)
+            Form2.form2_navigate2(TextBox4.Text)
         End If
 
     End Sub
@@ -550,11 +544,11 @@ Public Class Form1
     End Sub
 
     Private Sub TextBox5_TextChanged(sender As Object, e As EventArgs) Handles TextBox5.TextChanged
-        margin1 = Val(TextBox5.Text.ToString)
+        margin1 = Val(TextBox5.Text)
     End Sub
 
     Private Sub TextBox10_TextChanged(sender As Object, e As EventArgs) Handles TextBox10.TextChanged
-        margin2 = Val(TextBox10.Text.ToString)
+        margin2 = Val(TextBox10.Text)
     End Sub
 
     Private Sub Button13_Click(sender As Object, e As EventArgs) Handles Button13.Click
@@ -764,7 +758,6 @@ Public Class Form1
 
 
     Private Sub DataGridView1_DoubleClick(sender As Object, e As EventArgs) Handles DataGridView1.DoubleClick
-        Dim s As String
         Dim r As String
         Dim cell As DataGridViewCell
 
@@ -775,7 +768,6 @@ Public Class Form1
 
             ' Clicking the visible txt column opens the hidden full path in column 0. Clicking the
             ' title column navigates to the hidden URL in column 2.
-            s = DataGridView1.Rows(cell.RowIndex).Cells(cell.ColumnIndex).Value
             Select Case cell.ColumnIndex
 
                 Case 1  'txtの場合
@@ -831,17 +823,15 @@ Public Class Form1
     End Sub
 
     Private Sub TextBox12_TextChanged(sender As Object, e As EventArgs) Handles TextBox12.TextChanged
-        n2shift_text = TextBox12.Text.ToString
+        n2shift_text = TextBox12.Text
     End Sub
 
     Private Sub TextBox13_TextChanged(sender As Object, e As EventArgs) Handles TextBox13.TextChanged
-        n2shift_str = TextBox13.Text.ToString
+        n2shift_str = TextBox13.Text
     End Sub
 
     Private Sub Button14_Click(sender As Object, e As EventArgs) Handles Button14.Click
-        Dim n2shift As String
-        n2shift = F_set_servertime(TextBox12.Text.ToString, 1)
-        TextBox12.Text = n2shift
+        TextBox12.Text = F_set_servertime(TextBox12.Text, 1)
     End Sub
 
     Private Sub Button15_Click(sender As Object, e As EventArgs) Handles Button15.Click

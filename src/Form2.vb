@@ -1,7 +1,7 @@
 Public Class Form2
 
     Private Sub Button1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button1.Click
-        form2_navigate2(TextBox1.Text.ToString)
+        form2_navigate2(TextBox1.Text)
     End Sub
 
     Private Sub AxWebBrowser1_DocumentComplete(ByVal sender As Object, ByVal e As AxSHDocVw.DWebBrowserEvents2_DocumentCompleteEvent) Handles AxWebBrowser1.DocumentComplete
@@ -118,13 +118,12 @@ Public Class Form2
 
     Private Sub TextBox1_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox1.KeyPress
         If e.KeyChar = ChrW(Keys.Return) Then   ' ChrW(13) は押されたキーがEnterキーである場合
-            form2_navigate2(TextBox1.Text.ToString)
+            form2_navigate2(TextBox1.Text)
         End If
     End Sub
 
     Private Sub AxWebBrowser1_NewWindow3(ByVal sender As Object, ByVal e As AxSHDocVw.DWebBrowserEvents2_NewWindow3Event) Handles AxWebBrowser1.NewWindow3
-        Dim url As String = e.bstrUrl
-        form2_navigate2(url)
+        form2_navigate2(e.bstrUrl)
         ' Cancelling keeps pop-up links inside this window instead of opening a new one.
         e.cancel = True
     End Sub
@@ -132,10 +131,9 @@ Public Class Form2
     Private Sub AxWebBrowser1_ProgressChange(ByVal sender As Object, ByVal e As AxSHDocVw.DWebBrowserEvents2_ProgressChangeEvent) Handles AxWebBrowser1.ProgressChange
         Label1.Text = "読込中.."
         TextBox1.Text = AxWebBrowser1.LocationURL
-        Dim progress As Integer = e.progress
         ' Progress reaching its maximum also ends the wait, so either this event or
         ' DocumentComplete releases wait_browser.
-        If progress >= e.progressMax Then
+        If e.progress >= e.progressMax Then
             webuse = 0
             Label1.Text = "読込完了"
         End If

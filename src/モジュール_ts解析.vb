@@ -70,7 +70,7 @@ Module モジュール_ts解析
 
             ' Every packet must begin with the 0x47 sync byte; otherwise the scan stops with error
             ' 1.
-            If buf(0) <> Convert.ToInt32("47", 16) Then
+            If buf(0) <> &H47 Then
                 err_num = 1
                 err_str = "ヘッダーエラー 0x47から始まっていません"
                 Exit Do 'ヘッダーエラー
@@ -80,16 +80,16 @@ Module モジュール_ts解析
             Dim pcr_unix_usec As Date = "1970/01/01 09:00:00"
             Dim pcr_sec As Integer = 0
 
-            Dim lbPayloadUnitStart As Integer = (buf(1) And Convert.ToInt32("40", 16)) / Convert.ToInt32("40", 16)
+            Dim lbPayloadUnitStart As Integer = (buf(1) And &H40) / &H40
 
             ' The 13-bit PID is the low five bits of byte 1 plus all of byte 2; e.g. 0x40, 0x14
             ' gives 0x14.
-            Dim lbPID = (buf(1) And Convert.ToInt32("1F", 16)) * &H100 + buf(2)
+            Dim lbPID = (buf(1) And &H1F) * &H100 + buf(2)
             ' Padding makes PID 0 read "00", so it matches the PAT case.
             Dim lbPID16 As String = Convert.ToString(lbPID, 16).PadLeft(2, "0")
 
-            Dim lbAiruFlag As Integer = (buf(3) And Convert.ToInt32("20", 16)) / Convert.ToInt32("20", 16)
-            Dim lbPayloadFlag As Integer = (buf(3) And Convert.ToInt32("10", 16)) / Convert.ToInt32("10", 16)
+            Dim lbAiruFlag As Integer = (buf(3) And &H20) / &H20
+            Dim lbPayloadFlag As Integer = (buf(3) And &H10) / &H10
 
             Select Case lbPID16
 
@@ -140,7 +140,7 @@ Module モジュール_ts解析
 
                             ' With pointer field 0 the PAT program loop starts at byte 13, so
                             ' bytes 17–18 are the program number of the second entry.
-                            Dim s_sid As String = CInt(buf(17) * &H100 + buf(18)).ToString
+                            Dim s_sid As String = (buf(17) * &H100 + buf(18)).ToString
 
                             ' Program number 0 is skipped.
                             If Val(s_sid) > 0 Then
@@ -253,7 +253,7 @@ Module モジュール_ts解析
 
                 Dim pktype As Integer
 
-                If buf(0) <> Convert.ToInt32("47", 16) Then
+                If buf(0) <> &H47 Then
                     err_num = 11
                     err_str = "[末尾から]ヘッダーエラー0x47から始まっていません"
                     Exit For
@@ -263,7 +263,7 @@ Module モジュール_ts解析
                 Dim pcr_unix_usec As Date = "1970/01/01 09:00:00"
                 Dim pcr_sec As Integer
 
-                Dim lbPID = (buf(1) And Convert.ToInt32("1F", 16)) * &H100 + buf(2)
+                Dim lbPID = (buf(1) And &H1F) * &H100 + buf(2)
                 Dim lbPID16 As String = Convert.ToString(lbPID, 16).PadLeft(2, "0")
                 Select Case lbPID16
 

@@ -46,9 +46,7 @@ Module モジュール_コメント取得
         Dim i As Integer
         Dim cnt As Integer
         Dim html As String = ""
-        ' The count is kept as text and converted back to Integer when passed to
-        ' F_write_data2datagridview.
-        Dim write_num_str As String = 0
+        Dim write_num As Integer = 0
         'ブラウザから内容を取得する
         For i = 0 To 3 Step 1
             html = Get_IE_Source()
@@ -92,7 +90,7 @@ Module モジュール_コメント取得
 
         If html IsNot Nothing Then
             If html.Length > 10 Then
-                Dim txt_res_entered As String = Form1.TextBox2.Text.ToString
+                Dim txt_res_entered As String = Form1.TextBox2.Text
                 Dim reslst() As String = F_get_pattern(txt_res_entered)
                 If reslst IsNot Nothing Then
                     For cnt = 0 To reslst.Length - 1
@@ -145,7 +143,7 @@ Module モジュール_コメント取得
                                 Array.Copy(res_1, 0, jklbuf, jklbuf.Length - res_1.Length, res_1.Length)
                                 Array.Sort(jklbuf)
                                 log1write(filename & "上のデータにこのWEBページ上のコメント " & res_1.Length & "件を追加しました")
-                                write_num_str = res_1.Length
+                                write_num = res_1.Length
                             Else
                                 log1write("このWEBページのコメントはすでに" & filename & "上に存在しています")
                             End If
@@ -163,7 +161,7 @@ Module モジュール_コメント取得
                                 End If
                             Next
                             log1write(filename & "上のデータからこのWEBページ上のコメント " & myrmv & "件を削除しました")
-                            write_num_str = myrmv
+                            write_num = myrmv
                         End If
                     Else
                         If operation = 1 Then
@@ -201,7 +199,7 @@ Module モジュール_コメント取得
                         If filename.Length = 0 Then
                             cnt = 0
                             While filename.Length = 0
-                                If Val(jklbuf(cnt).mtime.ToString) > 0 Then
+                                If jklbuf(cnt).mtime > 0 Then
                                     ' With no file name, the first positive mtime names the file,
                                     ' e.g. mtime 1300000000 gives "1300000000.txt".
                                     filename = jklbuf(cnt).mtime.ToString & ".txt"
@@ -233,7 +231,7 @@ Module モジュール_コメント取得
                         ' reports 1.
                         If str2file(filepath & filename, str2txtfile, "UTF-8") = 1 Then
                             F_modify_filedate(filepath & filename, filedates(1))
-                            F_write_data2datagridview(operation, write_num_str)
+                            F_write_data2datagridview(operation, write_num)
 
                         End If
                     Else
@@ -324,9 +322,9 @@ Module モジュール_コメント取得
         F_Grid_1gyoushita()
         Dim filepath As String
         Try
-            F_set_grid(0, 0, Form1.TextBox6.Text.ToString, Nothing, Nothing, 0)
+            F_set_grid(0, 0, Form1.TextBox6.Text, Nothing, Nothing, 0)
 
-            Dim fullpath As String = Form1.TextBox6.Text.ToString
+            Dim fullpath As String = Form1.TextBox6.Text
             filepath = filepath2filename(fullpath)
             Dim sonotaj As String = filepath2path(fullpath, "")
             If sonotaj.LastIndexOf("\") >= 0 Then
@@ -345,11 +343,11 @@ Module モジュール_コメント取得
                 F_set_grid(2, 0, Form2.AxWebBrowser1.LocationURL, Nothing, Nothing, 0)
                 F_set_grid(3, 0, Form2.AxWebBrowser1.LocationName, Nothing, Nothing, 0)
             End If
-            F_set_grid(4, 0, Form1.TextBox7.Text.ToString, Nothing, Nothing, 0)
-            F_set_grid(5, 0, Form1.TextBox8.Text.ToString, Nothing, Nothing, 0)
-            F_set_grid(6, 0, Form1.TextBox9.Text.ToString, Nothing, Nothing, 0)
-            F_set_grid(7, 0, Form1.TextBox5.Text.ToString, Nothing, Nothing, 0)
-            F_set_grid(8, 0, Form1.TextBox10.Text.ToString, Nothing, Nothing, 0)
+            F_set_grid(4, 0, Form1.TextBox7.Text, Nothing, Nothing, 0)
+            F_set_grid(5, 0, Form1.TextBox8.Text, Nothing, Nothing, 0)
+            F_set_grid(6, 0, Form1.TextBox9.Text, Nothing, Nothing, 0)
+            F_set_grid(7, 0, Form1.TextBox5.Text, Nothing, Nothing, 0)
+            F_set_grid(8, 0, Form1.TextBox10.Text, Nothing, Nothing, 0)
             F_set_grid(9, 0, cnt.ToString, Nothing, Nothing, 0)
             Select Case AorD
                 Case 1
@@ -798,7 +796,7 @@ Module モジュール_コメント取得
                     my_result = "パターン[" & patternname & "]" & vbCrLf & my_result
                 End If
                 Form1.TextBox3.Text = my_result
-            ElseIf Form1.TextBox3.Text.ToString.Length = 0 Then
+            ElseIf Form1.TextBox3.Text.Length = 0 Then
                 Form1.TextBox3.Text = "パターン[" & patternname & "]　データの取得に失敗しました"
             End If
 
@@ -823,12 +821,10 @@ Module モジュール_コメント取得
         ' field in the order is searched from there. A field that is not found leaves where
         ' unchanged.
         Dim where As Integer = 0
-        Dim mhy As Integer = 0
         If kugiri.Length > 0 Then
             If cnt = 0 Then
                 log1write("【区切り処理前】" & res_txt)
             End If
-            Dim tmpstr As String = res_txt
             ' Each separator is numbered so a marker can point at one field. With kugiri "," the
             ' text "a,b,c" becomes "a,1b,2c", so the markers ,1 and ,2 bracket the second field.
             Dim lst() As String = Split(res_txt, kugiri)
@@ -853,7 +849,6 @@ Module モジュール_コメント取得
                         If tempdt.Length > 0 Then
                             If Val(tempdt) > 0 Then
                                 Dim jikan As String
-                                jikan = tempdt
                                 ' Full-width characters are narrowed first so the checks below see
                                 ' ASCII brackets and dots. The first bracketed part and everything
                                 ' from the first "." are cut before CDate.
@@ -889,7 +884,6 @@ Module モジュール_コメント取得
                                 End If
                             End If
                             where = res_txt.IndexOf(date1, where)
-                            mhy = mhy + 1
                         End If
                     Case 2 'ＩＤ
                         buf.user_id = Instr_pickup(res_txt, id1, id2, where, 2147400000)
@@ -907,7 +901,6 @@ Module モジュール_コメント取得
                         buf.message = trim_res(buf.message, 1)
                         If buf.message.Length > 0 Then
                             where = res_txt.IndexOf(comment1, where)
-                            mhy = mhy + 1
                         End If
                 End Select
             Next

@@ -184,11 +184,11 @@ Module モジュール_サーバー時刻取得
                                     ' treated as a clock reset. That end's value is used as it is,
                                     ' because interpolating across the reset would give a value
                                     ' that never held.
-                                    If Math.Abs(CInt(elaped2) - CInt(elaped1)) >= 5 And Math.Abs(elaped1) <= 1 Then
+                                    If Math.Abs(elaped2 - elaped1) >= 5 And Math.Abs(elaped1) <= 1 Then
                                         '値がリセットされたようだ
                                         i = elaped1
                                         log1write("　２ちゃんねるサーバーの時計がリセットされたようです")
-                                    ElseIf Math.Abs(CInt(elaped2) - CInt(elaped1)) >= 5 And Math.Abs(elaped2) <= 1 Then
+                                    ElseIf Math.Abs(elaped2 - elaped1) >= 5 And Math.Abs(elaped2) <= 1 Then
                                         '値がリセットされたようだ
                                         i = elaped2
                                         log1write("　２ちゃんねるサーバーの時計がリセットされたようです")
@@ -198,15 +198,13 @@ Module モジュール_サーバー時刻取得
                                         Dim elaped0 As Integer
                                         Dim elaped3 As Integer
                                         Dim delta As Integer
-                                        Dim ank As Double
 
                                         ' In VB "/" divides as Double, so the fraction is kept.
                                         ' Example: epochtime1=1000, epochtime2=1600, index1=1300,
                                         ' elaped1=2, elaped2=8 gives 2 + 6*(300/600) = 5.
                                         elaped0 = index1 - epochtime1
                                         elaped3 = epochtime2 - epochtime1
-                                        delta = CInt(elaped2) - CInt(elaped1) '指定時間でのズレを求める
-                                        ank = elaped0 / elaped3
+                                        delta = elaped2 - elaped1 '指定時間でのズレを求める
                                         Dim lnk2 As Double = elaped1
                                         If elaped3 <> 0 Then lnk2 = elaped1 + delta * (elaped0 / elaped3) '端数の切り上げ切り下げ
                                         lnk2 = Math.Round(lnk2, MidpointRounding.AwayFromZero)
@@ -467,7 +465,7 @@ Module モジュール_サーバー時刻取得
             Else
                 responseuri = ""
                 statuscode = 0
-                statusdescriptor = e.Message.ToString()
+                statusdescriptor = e.Message
 
             End If
         End Try

@@ -51,7 +51,7 @@ Module モジュール_初期設定
         Dim input_data_str As String
         Dim input_lines2() As String
         input_key_str = ""
-        input_lines2 = CType(file2line("Nicoj2Plus.ini", "shift_jis"), String())
+        input_lines2 = file2line("Nicoj2Plus.ini", "shift_jis")
 
         Dim str1() As String
         Dim str2() As String
@@ -85,13 +85,13 @@ Module モジュール_初期設定
                                     Case "max_1message_length"
                                         ' Val reads only the leading number. For example "300px"
                                         ' gives 300 and "abc" gives 0.
-                                        max_1message_length = Val(str1(1).ToString)
+                                        max_1message_length = Val(str1(1))
                                         no_data_check += 1
                                     Case "colormessage_2ch"
-                                        colormessage_2ch = Val(str1(1).ToString)
+                                        colormessage_2ch = Val(str1(1))
                                         no_data_check += 1
                                     Case "allcolorstr"
-                                        allcolorstr = str1(1).ToString
+                                        allcolorstr = str1(1)
                                         no_data_check += 1
                                     Case "colorset"
                                         ' Brackets are stripped, so "{pink, red}" and "pink,red"
@@ -113,15 +113,15 @@ Module モジュール_初期設定
                                         End If
                                         no_data_check += 1
                                     Case "allow_br"
-                                        allow_br = Val(str1(1).ToString)
+                                        allow_br = Val(str1(1))
                                         no_data_check += 1
                                     Case "timecheck_txt"
-                                        timecheck_txt = trim8(str1(1).ToString)
+                                        timecheck_txt = trim8(str1(1))
                                         no_data_check += 1
                                     ' This setting is read but not counted toward the required
                                     ' total.
                                     Case "innerBrowser"
-                                        form2_browser_on = Val(str1(1).ToString)
+                                        form2_browser_on = Val(str1(1))
                                     Case "bookmark1"
                                         ' The format is "address,label". Buttons 2 to 7 match
                                         ' bookmark1 to bookmark6. A blank address leaves the
