@@ -36,7 +36,7 @@ Module モジュール_ts解析
         ' One transport-stream packet; the file must start on a packet boundary.
         ReDim buf(188 - 1)
 
-        Dim select_sid_unix As Integer = 0
+        Dim select_sid As Integer = 0
         Dim sid_str As String = ""
         Dim m_str As String = ""
 
@@ -77,8 +77,8 @@ Module モジュール_ts解析
             End If
 
 
-            Dim pcr_unix_usec As Date = "1970/01/01 09:00:00"
-            Dim pcr_sec As Integer = 0
+            Dim tot_time As Date = "1970/01/01 09:00:00"
+            Dim mjd_days As Integer = 0
 
             Dim lbPayloadUnitStart As Integer = (buf(1) And &H40) / &H40
 
@@ -96,26 +96,26 @@ Module モジュール_ts解析
                 Case "14" 'PID=14
                     If f_get_start_time <= 1 Then 'start_timeが50年を切る以降の場合
                         sizereadnow = 2
-                        pcr_sec = buf(8) * &H100 + buf(9)
-                        pcr_unix_usec = DateAdd(DateInterval.Day, pcr_sec, epg_start_date)
+                        mjd_days = buf(8) * &H100 + buf(9)
+                        tot_time = DateAdd(DateInterval.Day, mjd_days, epg_start_date)
                         ' Hours, minutes and seconds are BCD: the hex text of 0x23 is "23", which
                         ' Val reads as 23.
-                        pcr_unix_usec = DateAdd(DateInterval.Hour, Val(Convert.ToString(buf(10), 16)), pcr_unix_usec)
-                        pcr_unix_usec = DateAdd(DateInterval.Minute, Val(Convert.ToString(buf(11), 16)), pcr_unix_usec)
-                        pcr_unix_usec = DateAdd(DateInterval.Second, Val(Convert.ToString(buf(12), 16)), pcr_unix_usec)
+                        tot_time = DateAdd(DateInterval.Hour, Val(Convert.ToString(buf(10), 16)), tot_time)
+                        tot_time = DateAdd(DateInterval.Minute, Val(Convert.ToString(buf(11), 16)), tot_time)
+                        tot_time = DateAdd(DateInterval.Second, Val(Convert.ToString(buf(12), 16)), tot_time)
 
 
                         'マミったらstart_timeが50年を切った場合
                         If f_get_start_time = 1 Then
 
-                            Dim pcr_unix As Integer = time2unix(pcr_unix_usec)
+                            Dim tot_unix As Integer = time2unix(tot_time)
                             Dim start_unix As Integer = time2unix(start_time)
 
                             ' The second time packet must fall 0–60 s after the first. Then 99
                             ' stops further time decoding; otherwise error 2 ends the scan.
-                            If pcr_unix - start_unix < 0 Or pcr_unix - start_unix > 60 Then
+                            If tot_unix - start_unix < 0 Or tot_unix - start_unix > 60 Then
                                 err_num = 2
-                                err_str = "録画開始時刻が不正です。1=" & start_time & " 2=" & pcr_unix_usec
+                                err_str = "録画開始時刻が不正です。1=" & start_time & " 2=" & tot_time
                                 Exit Do
                             Else
                                 f_get_start_time = 99
@@ -124,8 +124,8 @@ Module モジュール_ts解析
                         End If
 
 
-                        If pcr_unix_usec < start_time Then
-                            start_time = pcr_unix_usec
+                        If tot_time < start_time Then
+                            start_time = tot_time
                             f_get_start_time += 1
                         End If
 
@@ -154,8 +154,8 @@ Module モジュール_ts解析
 
                                 ' The smallest nonzero program number seen becomes the returned
                                 ' sid.
-                                If Val(s_sid) < select_sid_unix Or select_sid_unix = 0 Then
-                                    select_sid_unix = Val(s_sid)
+                                If Val(s_sid) < select_sid Or select_sid = 0 Then
+                                    select_sid = Val(s_sid)
                                 End If
 
                                 f_FF_count += 1
@@ -218,22 +218,19 @@ Module モジュール_ts解析
 
         ' Earlier than any real time, so the first time found from the end replaces it. It is
         ' returned unchanged when the end scan is skipped or finds nothing.
-        Dim start_timeTO As Date = "1970/01/01"
+        Dim end_time As Date = "1970/01/01"
 
-        Dim f_get_start_timeTO As Integer = 0 '0 or 99
-        Dim f_end_time As Integer = 1
+        Dim f_get_end_time As Integer = 0 '0 or 99
+        Dim back_count As Integer = 1
 
         ' The end scan runs only when the forward scan had no error.
         If err_num = 0 Then
 
 
-            Dim end_time As Date = "2037/12/31"
-
-
             'ファイルの最後から解析が必要な場合
             fs.Seek(188, IO.SeekOrigin.End)
 
-            For f_end_time = 1 To 299999
+            For back_count = 1 To 299999
 
                 Try
                     ' Each pass seeks back two packets and reads one, a net step of 188 bytes
@@ -260,43 +257,43 @@ Module モジュール_ts解析
                 End If
 
 
-                Dim pcr_unix_usec As Date = "1970/01/01 09:00:00"
-                Dim pcr_sec As Integer
+                Dim tot_time As Date = "1970/01/01 09:00:00"
+                Dim mjd_days As Integer
 
                 Dim lbPID = (buf(1) And &H1F) * &H100 + buf(2)
                 Dim lbPID16 As String = Convert.ToString(lbPID, 16).PadLeft(2, "0")
                 Select Case lbPID16
 
                     Case "14" 'PID=14
-                        If f_get_start_timeTO <= 1 Then 'start_timeが50年を切る以降の場合
+                        If f_get_end_time <= 1 Then 'start_timeが50年を切る以降の場合
                             sizereadnow = 2
-                            pcr_sec = buf(8) * &H100 + buf(9)
-                            pcr_unix_usec = DateAdd(DateInterval.Day, pcr_sec, epg_start_date)
-                            pcr_unix_usec = DateAdd(DateInterval.Hour, Val(Convert.ToString(buf(10), 16)), pcr_unix_usec)
-                            pcr_unix_usec = DateAdd(DateInterval.Minute, Val(Convert.ToString(buf(11), 16)), pcr_unix_usec)
-                            pcr_unix_usec = DateAdd(DateInterval.Second, Val(Convert.ToString(buf(12), 16)), pcr_unix_usec)
+                            mjd_days = buf(8) * &H100 + buf(9)
+                            tot_time = DateAdd(DateInterval.Day, mjd_days, epg_start_date)
+                            tot_time = DateAdd(DateInterval.Hour, Val(Convert.ToString(buf(10), 16)), tot_time)
+                            tot_time = DateAdd(DateInterval.Minute, Val(Convert.ToString(buf(11), 16)), tot_time)
+                            tot_time = DateAdd(DateInterval.Second, Val(Convert.ToString(buf(12), 16)), tot_time)
 
 
                             'マミったらstart_timeが50年を切った場合
-                            If f_get_start_timeTO = 1 Then
+                            If f_get_end_time = 1 Then
 
-                                Dim pcr_unix As Integer = time2unix(pcr_unix_usec)
-                                Dim end_unix As Integer = time2unix(start_timeTO)
+                                Dim tot_unix As Integer = time2unix(tot_time)
+                                Dim end_unix As Integer = time2unix(end_time)
 
-                                If end_unix - pcr_unix < 0 Or end_unix - pcr_unix > 60 Then
+                                If end_unix - tot_unix < 0 Or end_unix - tot_unix > 60 Then
                                     err_num = 12
-                                    err_str = "[末尾から]録画終了時刻が不正です。1=" & start_timeTO & " 2=" & pcr_unix_usec
+                                    err_str = "[末尾から]録画終了時刻が不正です。1=" & end_time & " 2=" & tot_time
                                     Exit For
                                 Else
-                                    f_get_start_timeTO = 99
+                                    f_get_end_time = 99
                                 End If
 
                             End If
 
 
-                            If pcr_unix_usec > start_timeTO Then
-                                start_timeTO = pcr_unix_usec
-                                f_get_start_timeTO += 1
+                            If tot_time > end_time Then
+                                end_time = tot_time
+                                f_get_end_time += 1
                             End If
 
 
@@ -333,7 +330,7 @@ Module モジュール_ts解析
 
                 ' The scan stops at the first time packet found from the end, which is the last
                 ' one in the file.
-                If f_get_start_timeTO <= 0 Then
+                If f_get_end_time <= 0 Then
                 Else
                     Exit For
                 End If
@@ -341,11 +338,11 @@ Module モジュール_ts解析
             Next
 
             ' Only a loop that ran to its end leaves the counter at 300000.
-            If f_end_time >= 300000 Then
+            If back_count >= 300000 Then
                 err_num = 14
                 If err_str.Length = 0 Then
-                    If f_get_start_timeTO = 0 Then err_str = "[末尾から]必要なパケットが見つかりませんでした。(tot)"
-                    If f_get_start_timeTO <> 0 Then err_str = "[末尾から]必要なパケットが見つかりませんでした。(pat)"
+                    If f_get_end_time = 0 Then err_str = "[末尾から]必要なパケットが見つかりませんでした。(tot)"
+                    If f_get_end_time <> 0 Then err_str = "[末尾から]必要なパケットが見つかりませんでした。(pat)"
 
                 End If
             End If
@@ -373,13 +370,13 @@ Module モジュール_ts解析
         End If
 
 
-        F_ts2sid_all.sid = select_sid_unix
+        F_ts2sid_all.sid = select_sid
         F_ts2sid_all.sid_str = sid_str
         F_ts2sid_all.start_time = start_time
         ' 32400 s is 9 hours.
         F_ts2sid_all.start_utime = time2unix(start_time) - 32400
-        F_ts2sid_all.end_time = start_timeTO
-        F_ts2sid_all.end_utime = time2unix(start_timeTO) - 32400
+        F_ts2sid_all.end_time = end_time
+        F_ts2sid_all.end_utime = time2unix(end_time) - 32400
         F_ts2sid_all.err = err_num
         F_ts2sid_all.errstr = err_str
 
