@@ -320,22 +320,22 @@ Module モジュール_コメント取得
     ''' </summary>
     Sub F_write_data2datagridview(ByVal AorD As Integer, ByVal cnt As Integer)
         F_Grid_1gyoushita()
-        Dim filepath As String
+        Dim txtcell As String
         Try
             F_set_grid(0, 0, Form1.TextBox6.Text, Nothing, Nothing, 0)
 
             Dim fullpath As String = Form1.TextBox6.Text
-            filepath = filepath2filename(fullpath)
-            Dim sonotaj As String = filepath2path(fullpath, "")
-            If sonotaj.LastIndexOf("\") >= 0 Then
+            txtcell = filepath2filename(fullpath)
+            Dim folder As String = filepath2path(fullpath, "")
+            If folder.LastIndexOf("\") >= 0 Then
                 Try
-                    filepath = sonotaj.Substring(sonotaj.LastIndexOf("\") + 1) & "\" & filepath
+                    txtcell = folder.Substring(folder.LastIndexOf("\") + 1) & "\" & txtcell
                 Catch ex As Exception
 
                 End Try
             End If
 
-            F_set_grid(1, 0, filepath, Nothing, Nothing, 0)
+            F_set_grid(1, 0, txtcell, Nothing, Nothing, 0)
             If form2_browser_on = 0 Then
                 F_set_grid(2, 0, IEappl.LocationURL, Nothing, Nothing, 0)
                 F_set_grid(3, 0, IEappl.LocationName, Nothing, Nothing, 0)
@@ -465,7 +465,7 @@ Module モジュール_コメント取得
             Dim id2 As String = ""
             Dim comment1 As String = ""
             Dim comment2 As String = ""
-            Dim kugiri As String = ""
+            Dim field_order As String = ""
             Dim s() As String
             Dim porder() As String
             Dim porderSTR As String = ""
@@ -476,8 +476,8 @@ Module モジュール_コメント取得
             porderSTR = ""
             porderLST = ""
             where = 0
-            ' Key lines take the form KEY{start}{end} with the key at column 0. kugiri records the
-            ' order in which DATE, ID and COMMENT appear, e.g. DATE, COMMENT, ID gives "1:3:2".
+            ' Key lines take the form KEY{start}{end} with the key at column 0. field_order records
+            ' the order in which DATE, ID and COMMENT appear, e.g. DATE, COMMENT, ID gives "1:3:2".
             For i = 0 To s.Length - 1 Step 1
                 If s(i).IndexOf("[") = 0 Then
                     patternname = Instr_pickup(s(i), "[", "]", 0, 2147400000)
@@ -497,17 +497,17 @@ Module モジュール_コメント取得
                             Case "DATE"
                                 date1 = porder(0)
                                 date2 = porder(1)
-                                kugiri = kugiri & porderLST & "1"
+                                field_order = field_order & porderLST & "1"
                                 porderLST = ":"
                             Case "ID"
                                 id1 = porder(0)
                                 id2 = porder(1)
-                                kugiri = kugiri & porderLST & "2"
+                                field_order = field_order & porderLST & "2"
                                 porderLST = ":"
                             Case "COMMENT"
                                 comment1 = porder(0)
                                 comment2 = porder(1)
-                                kugiri = kugiri & porderLST & "3"
+                                field_order = field_order & porderLST & "3"
                                 porderLST = ":"
                         End Select
                     ElseIf porder.Length = 1 Then
@@ -522,7 +522,7 @@ Module モジュール_コメント取得
 
             Next
 
-            Dim result As String = ""
+            Dim kugiri As String = ""
             ' SURE %CR% makes the whole source the thread. </THREAD> then serves as the RES end
             ' only when none was given.
             If sure_str = "%CR%" Then
@@ -532,19 +532,19 @@ Module モジュール_コメント取得
                     res_end = "</THREAD>"
                 End If
             End If
-            ' In %CR% mode each line becomes a post. The second RES value moves to result, which
-            ' F_get_res_parts receives as its kugiri field separator rather than as an end marker.
+            ' In %CR% mode each line becomes a post. The second RES value moves to kugiri, which
+            ' F_get_res_parts receives as its field separator rather than as an end marker.
             If res_str = "%CR%" Then
                 html = html.Replace(vbCrLf, "</RES><RES>")
                 html = html.Replace(Chr(10), "</RES><RES>")
                 res_str = "<RES>"
-                result = res_end
+                kugiri = res_end
                 res_end = "</RES>"
             End If
             ' Test mode checks that each marker is found after the previous one. It keeps the name
             ' of the last step that failed, so only that one is reported.
             If test = 1 Then
-                If result.Length = 0 Then
+                If kugiri.Length = 0 Then
                     Try
                         Dim seikei As Integer = 0
                         Dim error_result As String = ""
@@ -569,10 +569,10 @@ Module モジュール_コメント取得
                         log1write("レス開始位置=" & repos)
                         Dim reposB As Integer = repos
 
-                        Dim kugiri_lst() As String = kugiri.Split(":")
-                        If kugiri_lst IsNot Nothing Then
-                            For j = 0 To kugiri_lst.Length - 1
-                                Select Case kugiri_lst(j)
+                        Dim field_order_lst() As String = field_order.Split(":")
+                        If field_order_lst IsNot Nothing Then
+                            For j = 0 To field_order_lst.Length - 1
+                                Select Case field_order_lst(j)
                                     Case 1
                                         repos = html.IndexOf(date1, repos + 1)
                                         If repos <= seikei Then
@@ -700,7 +700,7 @@ Module モジュール_コメント取得
                                 ' The markers are put back around the text so field markers can
                                 ' match at its edges.
                                 res_txt = res_str & res_txt & res_end
-                                Dim res_temp As resustructure = F_get_res_parts(res_txt, kugiri, date1, date2, id1, id2, comment1, comment2, result, res_cnt)
+                                Dim res_temp As resustructure = F_get_res_parts(res_txt, field_order, date1, date2, id1, id2, comment1, comment2, kugiri, res_cnt)
                                 If res_temp.message.Length > 0 And res_temp.mtime > 0 Then
                                     If res_cnt = 0 Then
                                         log1write("パターン[" & patternname & "]でレスの取得が成功しました")
@@ -807,8 +807,8 @@ Module モジュール_コメント取得
     End Function
 
     ''' <summary>
-    ''' The parameter names are crossed with the caller's. porder receives the field order such as
-    ''' "1:3:2", and kugiri receives the separator, which is empty unless RES is %CR%.
+    ''' porder is the field order such as "1:3:2", and kugiri the separator, which is empty unless
+    ''' RES is %CR%.
     ''' </summary>
     Private Function F_get_res_parts(ByVal res_txt As String, ByVal porder As String, ByVal date1 As String, ByVal date2 As String, ByVal id1 As String, ByVal id2 As String, ByVal comment1 As String, ByVal comment2 As String, ByVal kugiri As String, ByVal cnt As Integer) As resustructure
         Dim i As Integer
@@ -921,17 +921,17 @@ Module モジュール_コメント取得
                 jikangai = 1
             End If
         Else
-            Dim krsu As String = ""
+            Dim mail_color As String = ""
             If colormessage_2ch = 1 Then
                 If colorset Is Nothing Then
-                    krsu = ""
+                    mail_color = ""
                 Else
                     ' The colour depends only on message length and mtime, so the same post always
                     ' gets the same one: length 12, mtime 40000 and 4 colours give 7612 Mod 4 = 0.
-                    krsu = colorset((buf.message.Length + buf.mtime - 32400) Mod colorset.Length)
+                    mail_color = colorset((buf.message.Length + buf.mtime - 32400) Mod colorset.Length)
                 End If
             Else
-                krsu = ""
+                mail_color = ""
             End If
             Dim userID_forXML As String = buf.user_id
             If userID_forXML.Length = 0 Then
@@ -944,7 +944,7 @@ Module モジュール_コメント取得
                 ' so the same post read with another shift does not match a stored line. A "<"
                 ' that trim_res decoded from &lt; is escaped again to keep the line XML.
                 buf.xml = "<chat thread=""" & "" & """ no=""" & "" & """ vpos=""" & "" & """ date=""" _
-                    & (buf.mtime + n2shift_s).ToString & """ mail=""" & krsu & """ user_id=""" _
+                    & (buf.mtime + n2shift_s).ToString & """ mail=""" & mail_color & """ user_id=""" _
                     & userID_forXML & """ anonymity=""1"">" & buf.message.Replace("<", "&lt;") & "</chat>"
             End If
         End If

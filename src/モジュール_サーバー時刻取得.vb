@@ -205,10 +205,10 @@ Module モジュール_サーバー時刻取得
                                         elaped0 = index1 - epochtime1
                                         elaped3 = epochtime2 - epochtime1
                                         delta = elaped2 - elaped1 '指定時間でのズレを求める
-                                        Dim lnk2 As Double = elaped1
-                                        If elaped3 <> 0 Then lnk2 = elaped1 + delta * (elaped0 / elaped3) '端数の切り上げ切り下げ
-                                        lnk2 = Math.Round(lnk2, MidpointRounding.AwayFromZero)
-                                        i = CInt(Math.Round(lnk2, MidpointRounding.AwayFromZero))
+                                        Dim elaped_at_index1 As Double = elaped1
+                                        If elaped3 <> 0 Then elaped_at_index1 = elaped1 + delta * (elaped0 / elaped3) '端数の切り上げ切り下げ
+                                        elaped_at_index1 = Math.Round(elaped_at_index1, MidpointRounding.AwayFromZero)
+                                        i = CInt(Math.Round(elaped_at_index1, MidpointRounding.AwayFromZero))
                                         log1write("近似時間1と2を考え合わせてズレ" & "=" & i & "を導き出しました")
                                     End If
                                     Form1.TextBox13.Text = i
