@@ -564,9 +564,9 @@ Public Class Form1
 
     Private Sub check_show_test()
         If show_test = 1 Then
-            ' 1360 is the form's MaximumSize width. The collapsed width is 657 + 36 = 693, which
-            ' hides the test panel that starts at x = 684.
-            Me.Width = 1360
+            ' The full width is the form's MaximumSize width, 1360. The collapsed width is 657 + 36 =
+            ' 693, which hides the test panel that starts at x = 684.
+            Me.Width = Me.MaximumSize.Width
         Else
             Me.Width = Button13.Location.X + 36
         End If
